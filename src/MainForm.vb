@@ -50,7 +50,7 @@ Public Class MainForm
         Try
             ' Booleans concatenate as "True" or "False", which CBool reads back on start. Write
             ' failures are ignored.
-            IO.File.WriteAllText("BSPTool.ini",
+            SaveSettings(
                              "RemoveVoid=" & cbRemoveVoid.Checked &
                              vbCrLf &
                              "FixInvisibleSemisolids=" & cbFixInvisibleSemisolids.Checked &

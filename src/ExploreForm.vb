@@ -2,7 +2,7 @@ Imports UPLib
 Imports UPLib.Models
 Imports UPLib.PackageClasses
 
-Partial Public Class Form1
+Partial Public Class ExploreForm
     ''' <summary>
     ''' Left drags turn and move forward, Right drags look around, and both together strafe and
     ''' change height.
@@ -15,6 +15,12 @@ Partial Public Class Form1
     End Enum
 
     Private WithEvents myGLView As GLViewControl
+
+    ''' <summary>
+    ''' The level that the main window has loaded, shown each time the window is shown.
+    ''' </summary>
+    Public LevelModel As Model
+    Public LevelFile As String
 
     ''' <summary>
     ''' When set, the sidebar is hidden and opening a map skips building the tree and the zone list.
@@ -187,10 +193,11 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' The GL view is created here and placed in ViewportPanel. The settings file is looked up in
-    ''' the working directory. Any read or parse error is ignored, and the defaults are kept.
+    ''' the working directory. Any read or parse error is ignored, and the defaults are kept. Load
+    ''' comes each time the window is shown, and the level from the main window is shown.
     ''' </summary>
-    Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
-        myGLView = New GLViewControl
+    Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        If myGLView Is Nothing Then myGLView = New GLViewControl
         myGLView.Dock = DockStyle.Fill
         myGLView.Parent = ViewportPanel
         myGLView.AllowDrop = True
@@ -210,50 +217,58 @@ Partial Public Class Form1
             End If
         Catch ex As Exception
         End Try
+        If LevelModel IsNot Nothing Then ShowLevel(LevelFile, LevelModel)
     End Sub
 
     Private Sub OpenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
         If OpenDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            SaveDlg.InitialDirectory = IO.Path.GetDirectoryName(OpenDlg.FileName)
-            SaveDlg.FileName = IO.Path.GetFileName(OpenDlg.FileName)
-            Me.Text = IO.Path.GetFileNameWithoutExtension(OpenDlg.FileName) + " - BSP Viewer"
             Dim model As UPLib.Models.Model = UPLib.Models.GetModel(UPLib.Models.FindLevelModel(New Package(OpenDlg.FileName)))
-            myGLView.Model = model
+            ShowLevel(OpenDlg.FileName, model)
+        End If
+    End Sub
 
-            ' With fast loading, the sidebar tree and the zone list are not rebuilt for the new
-            ' map.
-            If Not FastLoading Then
-                'generate sidebar
-                tvBSP.BeginUpdate()
-                tvBSP.Nodes.Clear()
-                Dim rootNode = tvBSP.Nodes.Add("Root node 0")
-                ' Tag holds the index in Model.Nodes. Leaf entries use -1, which tvBSP_AfterSelect
-                ' treats as having nothing to show.
-                rootNode.Tag = 0
-                AddNodesUnder(rootNode, model)
-                tvBSP.SelectedNode = tvBSP.Nodes(0)
-                tvBSP.EndUpdate()
-                UpdateYoureHere()
+    ''' <summary>
+    ''' Shows the level's model, as Open UNR and the main window's "Explore the BSP" do.
+    ''' </summary>
+    Private Sub ShowLevel(ByVal file As String, ByVal model As UPLib.Models.Model)
+        SaveDlg.InitialDirectory = IO.Path.GetDirectoryName(file)
+        SaveDlg.FileName = IO.Path.GetFileName(file)
+        Me.Text = IO.Path.GetFileNameWithoutExtension(file) + " - BSP Viewer"
+        myGLView.Model = model
 
-                'update "Invis to semisolid" dialog
-                cmbChangeZone.BeginUpdate()
-                cmbChangeZone.Items.Clear()
-                Dim zoneActorName As String
-                Dim i As Integer
-                ' The combo index equals the zone number, with zone 0 listed as the void. The
-                ' extra last entry stands for zone 63, and btnChangeZone relies on both of these.
-                For i = 0 To model.Zones.Count - 1
-                    If i <> 0 Then
-                        zoneActorName = model.Level.GetShortObjectName(model.Zones(i).ZoneActor)
-                    Else
-                        zoneActorName = "(void)"
-                    End If
-                    cmbChangeZone.Items.Add(i & ". " & zoneActorName)
-                Next
-                cmbChangeZone.Items.Add("63. LevelInfo")
-                cmbChangeZone.SelectedIndex = cmbChangeZone.Items.Count - 1
-                cmbChangeZone.EndUpdate()
-            End If
+        ' With fast loading, the sidebar tree and the zone list are not rebuilt for the new
+        ' map.
+        If Not FastLoading Then
+            'generate sidebar
+            tvBSP.BeginUpdate()
+            tvBSP.Nodes.Clear()
+            Dim rootNode = tvBSP.Nodes.Add("Root node 0")
+            ' Tag holds the index in Model.Nodes. Leaf entries use -1, which tvBSP_AfterSelect
+            ' treats as having nothing to show.
+            rootNode.Tag = 0
+            AddNodesUnder(rootNode, model)
+            tvBSP.SelectedNode = tvBSP.Nodes(0)
+            tvBSP.EndUpdate()
+            UpdateYoureHere()
+
+            'update "Invis to semisolid" dialog
+            cmbChangeZone.BeginUpdate()
+            cmbChangeZone.Items.Clear()
+            Dim zoneActorName As String
+            Dim i As Integer
+            ' The combo index equals the zone number, with zone 0 listed as the void. The
+            ' extra last entry stands for zone 63, and btnChangeZone relies on both of these.
+            For i = 0 To model.Zones.Count - 1
+                If i <> 0 Then
+                    zoneActorName = model.Level.GetShortObjectName(model.Zones(i).ZoneActor)
+                Else
+                    zoneActorName = "(void)"
+                End If
+                cmbChangeZone.Items.Add(i & ". " & zoneActorName)
+            Next
+            cmbChangeZone.Items.Add("63. LevelInfo")
+            cmbChangeZone.SelectedIndex = cmbChangeZone.Items.Count - 1
+            cmbChangeZone.EndUpdate()
         End If
     End Sub
 
@@ -771,7 +786,7 @@ Partial Public Class Form1
         Try
             ' This writes "FastLoading=True" or "FastLoading=False", the form that CBool reads
             ' back at startup. Write errors are ignored.
-            IO.File.WriteAllText("BSPTool.ini", "FastLoading=" & FastLoading)
+            SaveSettings("FastLoading=" & FastLoading)
         Catch ex As Exception
         End Try
     End Sub

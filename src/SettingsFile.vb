@@ -1,0 +1,12 @@
+''' <summary>
+''' BSPTool.ini holds the settings of both windows. Each writes its own lines ("Key=value") and
+''' keeps the lines of the other's keys.
+''' </summary>
+Module SettingsFile
+    Public Sub SaveSettings(text As String)
+        Dim keys = From line In text.Split({vbCrLf}, StringSplitOptions.None) Select line.Substring(0, line.IndexOf("=") + 1)
+        Dim others = From line In If(IO.File.Exists("BSPTool.ini"), IO.File.ReadAllLines("BSPTool.ini"), {})
+                     Where Not keys.Any(Function(key) line.StartsWith(key, StringComparison.OrdinalIgnoreCase))
+        IO.File.WriteAllText("BSPTool.ini", String.Join(vbCrLf, {text}.Concat(others)))
+    End Sub
+End Module
