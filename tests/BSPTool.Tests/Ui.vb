@@ -5,7 +5,7 @@ Imports UPLib
 Module Ui
     Public ReadOnly Data As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Ui).Assembly.Location), "Data")
 
-    ' Runs show; each window that it opens gets the next answer. A failed answer closes its window
+    ' Runs show; each modal window that it opens gets the next answer. A failed answer closes its window
     ' and is thrown once show returns.
     Public Sub Answer(show As Action, ParamArray answers As Action(Of Form)())
         Dim seen As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
@@ -14,7 +14,7 @@ Module Ui
         Dim nextAnswer As Integer = 0
         AddHandler timer.Tick,
             Sub()
-                Dim shown As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso Not seen.Contains(f))
+                Dim shown As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso Not seen.Contains(f))
                 If shown Is Nothing Then Return
                 seen.Add(shown)
                 nextAnswer += 1
@@ -64,8 +64,16 @@ Module Ui
         obj.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(obj, args)
     End Sub
 
+    ' The maps that a run writes, in a folder emptied when the run starts
+    Private ReadOnly Temp As String = EmptyFolder(IO.Path.Combine(IO.Path.GetTempPath(), "BSPTool.Tests"))
+
+    Private Function EmptyFolder(path As String) As String
+        If IO.Directory.Exists(path) Then IO.Directory.Delete(path, True)
+        Return IO.Directory.CreateDirectory(path).FullName
+    End Function
+
     Public Function TempMap() As String
-        Return IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".unr")
+        Return IO.Path.Combine(Temp, IO.Path.GetRandomFileName() & ".unr")
     End Function
 
     ' A copy of a test map, to open, change and save
