@@ -196,7 +196,7 @@ Partial Public Class ExploreForm
     ''' the working directory. Any read or parse error is ignored, and the defaults are kept. Load
     ''' comes each time the window is shown, and the level from the main window is shown.
     ''' </summary>
-    Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ExploreForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If myGLView Is Nothing Then myGLView = New GLViewControl
         myGLView.Dock = DockStyle.Fill
         myGLView.Parent = ViewportPanel
