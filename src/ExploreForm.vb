@@ -106,7 +106,7 @@ Partial Public Class ExploreForm
         End If
         PrevMouseX += targetPos.X - mousePos.X
         PrevMouseY += targetPos.Y - mousePos.Y
-        SetMousePosition(targetPos)
+        If targetPos <> mousePos Then SetMousePosition(targetPos)
     End Sub
 
     Public Sub SetMousePosition(ByVal pos As Point)

@@ -94,6 +94,29 @@ Public Class ExploreFormTests
     End Sub
 
     <Fact>
+    Public Sub ADragMovesThePointerOnlyToWrapItAtTheViewsEdges()
+        Explore("Sample.unr",
+            Sub(form)
+                Dim glView As GLViewControl = View(form)
+                Dim down As New MouseEventArgs(MouseButtons.Left, 1, 100, 90, 0)
+                Cursor.Position = glView.PointToScreen(New Point(100, 90))
+                Application.DoEvents()
+                ' Inside the view the pointer stays put: moving it raises another move, a loop under Mono
+                Dim moves As Integer = 0
+                AddHandler glView.MouseMove, Sub() moves += 1
+                Invoke(form, "myGLView_MouseDown", glView, down)
+                Invoke(form, "myGLView_MouseMove", glView, down)
+                Application.DoEvents()
+                Assert.Equal(0, moves)
+                ' Past the right edge it wraps one width to the left
+                Invoke(form, "myGLView_MouseDown", glView, down)
+                Mouse(form, "myGLView_MouseMove", MouseButtons.Left, glView.Width + 5, 90)
+                Assert.Equal(glView.PointToScreen(New Point(5, 90)), Cursor.Position)
+                Mouse(form, "myGLView_MouseUp", MouseButtons.Left, 5, 90)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SetChangesTheZoneAtTheCamera()
         Explore("Sample.unr",
             Sub(form)
