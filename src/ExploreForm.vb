@@ -142,7 +142,6 @@ Partial Public Class ExploreForm
         ' If no button is reported as held during a move, movement stops. A release that never
         ' reached MouseUp therefore cannot leave the camera moving.
         If e.Button = Windows.Forms.MouseButtons.None Then CameraMoveMode = CameraMovement.None
-        If CameraMoveMode <> CameraMovement.None Then WrapMouse()
 
         Dim DeltaX As Integer = e.X - PrevMouseX
         Dim DeltaY As Integer = e.Y - PrevMouseY
@@ -184,6 +183,7 @@ Partial Public Class ExploreForm
 
         PrevMouseX = e.X
         PrevMouseY = e.Y
+        If CameraMoveMode <> CameraMovement.None Then WrapMouse()
     End Sub
 
     Private Sub UpdateView()
@@ -395,6 +395,7 @@ Partial Public Class ExploreForm
 
 
     Private Sub ImportOBJToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportOBJToolStripMenuItem.Click
+        If myGLView.Model Is Nothing Then Exit Sub
         If OpenOBJDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim objFile = New OBJ(OpenOBJDlg.FileName)
 
@@ -729,6 +730,9 @@ Partial Public Class ExploreForm
 
     Private Sub btnFlipZones_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlipZones.Click
         If myGLView.Model Is Nothing Then Exit Sub
+        If myGLView.iSelectedNode = -1 Then
+            Exit Sub
+        End If
         Dim node As BspNode = myGLView.Model.Nodes(myGLView.iSelectedNode)
         Utils.Swap(node.iZone0, node.iZone1)
         myGLView.Model.Nodes(myGLView.iSelectedNode) = node

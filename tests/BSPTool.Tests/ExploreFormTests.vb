@@ -108,10 +108,14 @@ Public Class ExploreFormTests
                 Invoke(form, "myGLView_MouseMove", glView, down)
                 Application.DoEvents()
                 Assert.Equal(0, moves)
-                ' Past the right edge it wraps one width to the left
+                ' Past the right edge it wraps one width to the left, and the camera turns by the move alone
                 Invoke(form, "myGLView_MouseDown", glView, down)
+                Dim turn As Double = glView.CameraRotationH
                 Mouse(form, "myGLView_MouseMove", MouseButtons.Left, glView.Width + 5, 90)
                 Assert.Equal(glView.PointToScreen(New Point(5, 90)), Cursor.Position)
+                Assert.Equal(turn + (glView.Width - 95) * 0.18, glView.CameraRotationH, 3)
+                Mouse(form, "myGLView_MouseMove", MouseButtons.Left, 10, 90)
+                Assert.Equal(turn + (glView.Width - 90) * 0.18, glView.CameraRotationH, 3)
                 Mouse(form, "myGLView_MouseUp", MouseButtons.Left, 5, 90)
             End Sub)
     End Sub
@@ -229,6 +233,8 @@ Public Class ExploreFormTests
                 form.tvBSP.SelectedNode = Entry(form, "Front node 1", "Front node 2")
                 Invoke(form, "btnFlipZones_Click", form, EventArgs.Empty)
                 Assert.Equal({1, 2}, {model.Nodes(2).iZone0, model.Nodes(2).iZone1})
+                form.tvBSP.SelectedNode = Entry(form, "Back leaf 0, zone 0")
+                Invoke(form, "btnFlipZones_Click", form, EventArgs.Empty)
                 Invoke(form, "RemoveAllZonesToolStripMenuItem_Click", form, EventArgs.Empty)
                 Assert.All(model.Nodes, Sub(n) Assert.Equal({63, 63}, {n.iZone0, n.iZone1}))
                 Invoke(form, "WigglePointsToolStripMenuItem_Click", form, EventArgs.Empty)
