@@ -193,7 +193,7 @@ Partial Public Class ExploreForm
 
     ''' <summary>
     ''' The GL view is created here and placed in ViewportPanel. The settings file is looked up in
-    ''' the working directory. Any read or parse error is ignored, and the defaults are kept. Load
+    ''' the program's folder. Any read or parse error is ignored, and the defaults are kept. Load
     ''' comes each time the window is shown, and the level from the main window is shown.
     ''' </summary>
     Private Sub ExploreForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -204,8 +204,8 @@ Partial Public Class ExploreForm
 
         'read settings
         Try
-            If IO.File.Exists("BSPTool.ini") Then
-                Using tr As New IO.StreamReader("BSPTool.ini")
+            If IO.File.Exists(SettingsPath) Then
+                Using tr As New IO.StreamReader(SettingsPath)
                     Dim line As String
                     Do While Not tr.EndOfStream
                         line = tr.ReadLine
