@@ -785,7 +785,7 @@ Partial Public Class ExploreForm
         MessageBox.Show(My.Resources.HelpText, "Help")
     End Sub
 
-    Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub ExploreForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'save settings
         Try
             ' This writes "FastLoading=True" or "FastLoading=False", the form that CBool reads
