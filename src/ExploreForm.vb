@@ -363,7 +363,7 @@ Partial Public Class ExploreForm
             With myGLView.Model
                 Dim text As String = ""
                 ' Passing -1 and Nothing means this call does not need the node and side outputs.
-                Dim regio As PointRegion = .GetLocZone(CType(myGLView.CameraPosition, Vector), -1, Nothing)
+                Dim regio As PointRegion = .GetLocZone(myGLView.CameraPosition, -1, Nothing)
                 text &= "iLeaf: " & regio.iLeaf & ", ZoneNumber: " & regio.ZoneNumber & ", ZoneActor: "
                 ' Zone number 0 is the void. A zone actor reference of 0 is shown as LevelInfo.
                 If regio.ZoneNumber = 0 Then
@@ -644,7 +644,7 @@ Partial Public Class ExploreForm
         If myGLView.Model Is Nothing Then Exit Sub
         Dim back As Boolean
         Dim iNode As Integer
-        Dim regio As PointRegion = myGLView.Model.GetLocZone(CType(myGLView.CameraPosition, Vector), iNode, back)
+        Dim regio As PointRegion = myGLView.Model.GetLocZone(myGLView.CameraPosition, iNode, back)
         Dim zone As Integer = cmbChangeZone.SelectedIndex
         ' The last combo entry maps to zone 63.
         If zone = cmbChangeZone.Items.Count - 1 Then zone = 63
